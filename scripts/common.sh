@@ -1,0 +1,16 @@
+# Sourced by test.sh and start.sh: installs, builds, gives a display (Xvfb where there is none)
+# and starts the stand-ins; all that it started is stopped when the calling script ends.
+set -euo pipefail
+cd "$(dirname "$0")/.."
+export MONO_IOMAP=all
+bash scripts/install.sh
+STARTED=()
+stop_started() { for p in "${STARTED[@]}"; do kill "$p" 2>/dev/null || true; done; }
+trap stop_started EXIT
+if [ -z "${DISPLAY:-}" ]; then
+  dfile=$(mktemp)
+  Xvfb -displayfd 3 -screen 0 1024x768x24 3>"$dfile" 2>/dev/null & STARTED+=("$!")
+  while [ ! -s "$dfile" ]; do sleep 0.2; done
+  export DISPLAY=":$(cat "$dfile")"
+fi
+for project in src/CTHarness.vbproj "$@"; do dotnet build -nologo -v q "$project"; done
