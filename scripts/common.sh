@@ -13,4 +13,14 @@ if [ -z "${DISPLAY:-}" ]; then
   while [ ! -s "$dfile" ]; do sleep 0.2; done
   export DISPLAY=":$(cat "$dfile")"
 fi
-for project in src/CTHarness.vbproj "$@"; do dotnet build -nologo -v q "$project"; done
+for project in src/CTHarness.vbproj stubs/SqlServer/SqlServer.vbproj "$@"; do
+  dotnet build -nologo -v q "$project"
+done
+# start_stub PORT COMMAND...: starts a stand-in and waits until it listens on PORT.
+start_stub() {
+  local port=$1; shift
+  "$@" & STARTED+=("$!")
+  for _ in $(seq 150); do (exec 3<>"/dev/tcp/localhost/$port") 2>/dev/null && return; sleep 0.2; done
+  echo "the stand-in '$*' did not listen on port $port"; exit 1
+}
+start_stub 1433 dotnet stubs/SqlServer/bin/Debug/net10.0/SqlServer.dll

@@ -318,9 +318,9 @@ Public Class frmHarness
             Select Case strInterval
                 Case "Quarter"
                     datTemp = datStartDate.AddMonths(3 * (j - 1))
-                    ' This holds only for months that start a quarter. April gives 4 \ 3 + 1 = 2,
-                    ' and October gives 10 \ 3 + 1 = 4.
-                    astrArray(0, j) = datTemp.Year & "Q" & CStr((datTemp.Month \ 3) + 1)
+                    ' A month's quarter: March gives (3 - 1) \ 3 + 1 = 1, and October gives
+                    ' (10 - 1) \ 3 + 1 = 4.
+                    astrArray(0, j) = datTemp.Year & "Q" & CStr(((datTemp.Month - 1) \ 3) + 1)
                 Case "Month"
                     datTemp = datStartDate.AddMonths(j - 1)
                     astrArray(0, j) = Format(datTemp, "MMM") & " " & CStr(datTemp.Year)

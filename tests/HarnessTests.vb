@@ -80,4 +80,65 @@ Public Class HarnessTests
         End Using
     End Sub
 
+    ' Execute runs the query on the SQL Server stand-in's sample IXVERA_Cust database.
+    Private Shared Function Execute(ByVal frm As frmHarness) As String
+        frm.cmdQuery.PerformClick()
+        frm.cmdExecute.PerformClick()
+        Return frm.txtDoc.Text
+    End Function
+
+    <Fact>
+    Public Sub ExecuteFillsTheCrosstabFromTheDatabase()
+        Using frm As frmHarness = NewHarness()
+            Dim doc As String = Execute(frm)
+            Assert.Contains("<col id='st_CO_2001Q1' cell='R2C2'>$220</col>", doc)
+            Assert.Contains("<col id='st_KS_2001Q1' cell='R4C2'>400</col>", doc)
+            Assert.Contains("<col id='st_IA_2001Q4' cell='R3C5'>520</col>", doc)
+            Assert.Contains("<col id='total' cell='R2C6'>$520</col>", doc)
+            Assert.Contains("<col id='total' cell='R14C2'>$1,287</col>", doc)
+            Assert.Contains("<col id='total' cell='R14C6'>$2,738</col>", doc)
+            Assert.Equal(14, frm.lstArray.Items.Count)
+            Assert.NotEqual("", frm.txtQueryTime.Text)
+        End Using
+    End Sub
+
+
+    <Fact>
+    Public Sub ExecuteByCategoryPlacesCategoryRowsAndLeavesOutTheDeletedItem()
+        Using frm As frmHarness = NewHarness()
+            frm.optCategories.Checked = True
+            Dim doc As String = Execute(frm)
+            Assert.Contains("<col id='cat_CAMC_2001Q1' cell='R3C2'>799</col>", doc)
+            Assert.Contains("<col id='cat_DVDP_2001Q1' cell='R6C2'>267</col>", doc)
+            Assert.Contains("<col id='cat_SPKB_2001Q1' cell='R10C2'>0</col>", doc)
+            Assert.Contains("<col id='total' cell='R10C6'>$0</col>", doc)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ExecuteLeavesZeroCellsEmptyAndTotalsOutWhenTheyAreOff()
+        Using frm As frmHarness = NewHarness()
+            frm.chkNullToZero.Checked = False
+            frm.chkRowTotals.Checked = False
+            frm.chkColTotals.Checked = False
+            Dim doc As String = Execute(frm)
+            Assert.Contains("<col id='st_CO_2001Q3' cell='R2C4'></col>", doc)
+            Assert.Contains("<col id='st_CO_2001Q1' cell='R2C2'>$220</col>", doc)
+            Assert.DoesNotContain("hdr_col_Totals", doc)
+            Assert.DoesNotContain("cell='R2C6'", doc)
+            Assert.DoesNotContain("cell='R14C", doc)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub QuarterReportFromMarchLabelsAndFillsItsFirstColumnAsQ1()
+        Using frm As frmHarness = NewHarness()
+            frm.txtStartDate.Text = "3/1/2001"
+            Dim doc As String = Execute(frm)
+            Assert.Contains("<col id='hdr_col_2001Q1' cell='R1C2'>2001Q1</col>", doc)
+            Assert.Contains("<col id='st_TX_2001Q1' cell='R12C2'>267</col>", doc)
+        End Using
+    End Sub
+
+
 End Class
