@@ -13,8 +13,8 @@ if [ -z "${DISPLAY:-}" ]; then
   while [ ! -s "$dfile" ]; do sleep 0.2; done
   export DISPLAY=":$(cat "$dfile")"
 fi
-for project in src/CTHarness.vbproj stubs/SqlServer/SqlServer.vbproj "$@"; do
-  dotnet build -nologo -v q "$project"
+for project in src/CTHarness.vbproj stubs/SqlServer/SqlServer.vbproj stubs/ReportsService/ReportsService.vbproj "$@"; do
+  dotnet build -nologo -v q -clp:NoSummary "$project"
 done
 # start_stub PORT COMMAND...: starts a stand-in and waits until it listens on PORT.
 start_stub() {
@@ -24,3 +24,4 @@ start_stub() {
   echo "the stand-in '$*' did not listen on port $port"; exit 1
 }
 start_stub 1433 dotnet stubs/SqlServer/bin/Debug/net10.0/SqlServer.dll
+start_stub 8731 mono stubs/ReportsService/bin/Debug/net48/ReportsService.exe

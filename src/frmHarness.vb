@@ -126,6 +126,7 @@ Public Class frmHarness
                     blnStates = False
                 End If
                 strStartDate = .ReadElementString("startdate")
+                datStartDate = CDate(strStartDate)
                 strStartTime = .ReadElementString("starttime")
                 strInterval = .ReadElementString("interval")
                 strDataCols = .ReadElementString("datacolumns")
@@ -174,7 +175,8 @@ Public Class frmHarness
         Dim strWhere As String
         Dim strSQL As String
         Dim strItemID As String
-        ' The end date is counted from datStartDate, which only txtStartDate_TextChanged sets.
+        ' The end date is counted from datStartDate, the start date of the form or of the request
+        ' document.
         Dim datEndDate As Date = datStartDate
 
         ' Write-in ending date

@@ -141,4 +141,44 @@ Public Class HarnessTests
     End Sub
 
 
+    <Fact>
+    Public Sub ConsumeShowsTheSameResponseAsExecuteThroughTheWebService()
+        Using frm As frmHarness = NewHarness()
+            frm.cboInterval.SelectedIndex = 1
+            frm.optCategories.Checked = True
+            frm.txtStartDate.Text = "4/1/2001"
+            Dim executed As String = Execute(frm)
+            frm.cmdResponse.PerformClick()
+            Assert.Equal(executed, frm.txtDoc.Text)
+            Assert.Contains("<col id='cat_RCVA_Apr 2001' cell='R7C2'>300</col>", executed)
+            Assert.NotEqual("", frm.txtWSTime.Text)
+        End Using
+    End Sub
+
+    Private Shared Function RequestDoc(ByVal frm As frmHarness, ByVal title As String, ByVal start As String) As String
+        Return frm.txtDoc.Text.Replace("2001 Quarterly Orders by State", title) _
+            .Replace("<interval>Quarter</interval>", "<interval>Month</interval>") _
+            .Replace("<startdate>1/1/2001</startdate>", "<startdate>" & start & "</startdate>")
+    End Function
+
+    <Fact>
+    Public Sub TimeSeriesReportFollowsTheRequestDocumentNotTheForm()
+        Using frm As frmHarness = NewHarness()
+            Dim report As String = frm.TimeSeriesReport(RequestDoc(frm, "Own Title", "6/1/2001"))
+            Assert.Contains("<title>Own Title</title>", report)
+            Assert.Contains("<col id='hdr_col_Jun 2001' cell='R1C2'>Jun 2001</col>", report)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TimeSeriesReportWithAMissingElementUsesTheFieldsReadUpToIt()
+        Using frm As frmHarness = NewHarness()
+            Dim request As String = RequestDoc(frm, "Short Request", "6/1/2001").Replace("<interval>Month</interval>", "")
+            Dim report As String = frm.TimeSeriesReport(request)
+            Assert.Contains("<title>Short Request</title>", report)
+            Assert.Contains("<col id='hdr_col_2001Q2' cell='R1C2'>2001Q2</col>", report)
+        End Using
+    End Sub
+
+
 End Class
