@@ -13,7 +13,8 @@ if [ -z "${DISPLAY:-}" ]; then
   while [ ! -s "$dfile" ]; do sleep 0.2; done
   export DISPLAY=":$(cat "$dfile")"
 fi
-for project in src/CTHarness.vbproj stubs/SqlServer/SqlServer.vbproj stubs/ReportsService/ReportsService.vbproj "$@"; do
+for project in src/CTHarness.vbproj stubs/SqlServer/SqlServer.vbproj stubs/ReportsService/ReportsService.vbproj \
+               stubs/iexplore/iexplore.vbproj "$@"; do
   dotnet build -nologo -v q -clp:NoSummary "$project"
 done
 # start_stub PORT COMMAND...: starts a stand-in and waits until it listens on PORT.
@@ -25,3 +26,4 @@ start_stub() {
 }
 start_stub 1433 dotnet stubs/SqlServer/bin/Debug/net10.0/SqlServer.dll
 start_stub 8731 mono stubs/ReportsService/bin/Debug/net48/ReportsService.exe
+install -D stubs/iexplore/bin/Debug/net48/iexplore.exe "/Program Files/Internet Explorer/iexplore.exe"

@@ -181,4 +181,42 @@ Public Class HarnessTests
     End Sub
 
 
+    ' A mouse button pressed on the document box, as the window passes it on.
+    Private Shared Sub MouseDown(ByVal frm As frmHarness, ByVal button As MouseButtons)
+        GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic) _
+            .Invoke(frm.txtDoc, New Object() {New MouseEventArgs(button, 1, 10, 10, 0)})
+    End Sub
+
+    ' The text of the document saved beside the program since the given time, or Nothing.
+    Private Shared Function SavedSince(ByVal since As Date, ByVal name As String) As String
+        Dim file As String = IO.Path.Combine(Application.StartupPath, name)
+        If IO.File.GetLastWriteTimeUtc(file) < since Then Return Nothing
+        Return IO.File.ReadAllText(file)
+    End Function
+
+    <Fact>
+    Public Sub RightClickSavesTheRequestAndOpensIt()
+        Dim since As Date = Date.UtcNow
+        Using frm As frmHarness = NewHarness()
+            MouseDown(frm, MouseButtons.Right)
+            Assert.Equal(frm.txtDoc.Text, SavedSince(since, "Request.xml"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RightClickSavesTheResponseAndNothingForSqlOrALeftClick()
+        Dim since As Date = Date.UtcNow
+        Using frm As frmHarness = NewHarness()
+            MouseDown(frm, MouseButtons.Left)
+            Assert.Null(SavedSince(since, "Request.xml"))
+            frm.cmdQuery.PerformClick()
+            MouseDown(frm, MouseButtons.Right)
+            Assert.Null(SavedSince(since, "Request.xml"))
+            Assert.Null(SavedSince(since, "Response.xml"))
+            frm.cmdExecute.PerformClick()
+            MouseDown(frm, MouseButtons.Right)
+            Assert.Equal(frm.txtDoc.Text, SavedSince(since, "Response.xml"))
+        End Using
+    End Sub
+
 End Class
