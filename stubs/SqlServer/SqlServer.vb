@@ -149,7 +149,7 @@ Module SqlServer
                     End Using
                 End Using
             End SyncLock
-        Catch ex As Exception When TypeOf ex Is SqliteException OrElse TypeOf ex Is FormatException
+        Catch ex As Exception
             Return ErrorAnswer(ex.Message)
         End Try
         If names.Count = 0 Then Return Done(&H10, &HC1, rows.Count)
