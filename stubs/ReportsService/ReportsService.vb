@@ -6,9 +6,9 @@ Module ReportsService
 
     Private Const Soap As String = "http://schemas.xmlsoap.org/soap/envelope/"
 
-    <STAThread()> Sub Main(ByVal args As String())
+    <STAThread()> Sub Main()
         Dim listener As New HttpListener()
-        listener.Prefixes.Add(If(args.Length > 0, args(0), "http://localhost:8731/"))
+        listener.Prefixes.Add("http://localhost:8731/")
         listener.Start()
         Console.WriteLine("Report web service stand-in listening on " & listener.Prefixes(0))
         Do

@@ -7,8 +7,7 @@ Module SqlServer
     Private ReadOnly db As New SqliteConnection("Data Source=:memory:")
     Private Const PacketSize As Integer = 4096
 
-    Sub Main(ByVal args As String())
-        Dim port As Integer = If(args.Length > 0, CInt(args(0)), 1433)
+    Sub Main()
         db.Open()
         db.CreateFunction("DATEPART", New Func(Of String, String, Long)(AddressOf DatePartOf), True)
         db.CreateFunction("DATENAME", New Func(Of String, String, String)(AddressOf DateNameOf), True)
@@ -16,9 +15,9 @@ Module SqlServer
             load.CommandText = File.ReadAllText(Path.Combine(AppContext.BaseDirectory, "IXVERA_Cust.sql"))
             load.ExecuteNonQuery()
         End Using
-        Dim listener As New TcpListener(IPAddress.Any, port)
+        Dim listener As New TcpListener(IPAddress.Any, 1433)
         listener.Start()
-        Console.WriteLine("SQL Server stand-in listening on port " & port)
+        Console.WriteLine("SQL Server stand-in listening on port 1433")
         Do
             Dim client As TcpClient = listener.AcceptTcpClient()
             Dim session As New Threading.Thread(Sub() Serve(client))
