@@ -4,8 +4,7 @@
 set -euo pipefail
 PKGS="mono-runtime mono-devel libmono-system-windows-forms4.0-cil libmono-system-data4.0-cil
       libmono-system-web-services4.0-cil libmono-system-runtime-serialization4.0-cil libgdiplus xvfb"
-if dpkg-query -W -f='${Status}\n' $PKGS 2>/dev/null | grep -vq "install ok installed" \
-   || [ "$(dpkg-query -W -f='${Status}\n' $PKGS 2>/dev/null | wc -l)" -ne "$(echo $PKGS | wc -w)" ]; then
+if ! dpkg -s $PKGS >/dev/null 2>&1; then
   apt-get update
   DEBIAN_FRONTEND=noninteractive apt-get install -y --no-install-recommends $PKGS
 fi

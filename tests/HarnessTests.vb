@@ -102,7 +102,6 @@ Public Class HarnessTests
         End Using
     End Sub
 
-
     <Fact>
     Public Sub ExecuteByCategoryPlacesCategoryRowsAndLeavesOutTheDeletedItem()
         Using frm As frmHarness = NewHarness()
@@ -139,7 +138,6 @@ Public Class HarnessTests
             Assert.Contains("<col id='st_TX_2001Q1' cell='R12C2'>267</col>", doc)
         End Using
     End Sub
-
 
     <Fact>
     Public Sub ConsumeShowsTheSameResponseAsExecuteThroughTheWebService()
@@ -179,7 +177,6 @@ Public Class HarnessTests
             Assert.Contains("<col id='hdr_col_2001Q2' cell='R1C2'>2001Q2</col>", report)
         End Using
     End Sub
-
 
     ' A mouse button pressed on the document box, as the window passes it on.
     Private Shared Sub MouseDown(ByVal frm As frmHarness, ByVal button As MouseButtons)
