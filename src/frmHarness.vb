@@ -110,8 +110,7 @@ Public Class frmHarness
                 .MoveToContent()
                 ' The reader expects the elements in exactly this order; ReadElementString skips
                 ' whitespace before each one. An element that is out of order or missing raises an
-                ' exception that is caught, leaving the fields read up to that point, and the
-                ' report is still built.
+                ' exception that is passed on to the caller, and no report is built.
                 .Read()
                 strTitle = .ReadElementString("title")
                 .Read()
@@ -150,6 +149,7 @@ Public Class frmHarness
             End With
 
         Catch
+            Throw
         Finally
             ' Clean up reader and XML connection objects
             strReader.Close()
@@ -359,43 +359,47 @@ Public Class frmHarness
             .Open()
         End With
 
-        ' Create the command and result objects
-        cmdSQL = conSQL.CreateCommand()
+        ' The connection is closed, with its reader, also when the query or reading a row fails.
+        Try
+            ' Create the command and result objects
+            cmdSQL = conSQL.CreateCommand()
 
-        'execute the SQL command against the connection object
-        With cmdSQL
-            .CommandType = CommandType.Text
-            .CommandText = strSQL
-            readSQL = .ExecuteReader
-        End With
+            'execute the SQL command against the connection object
+            With cmdSQL
+                .CommandType = CommandType.Text
+                .CommandText = strSQL
+                readSQL = .ExecuteReader
+            End With
 
-        ' populate the array object with values returned by the query
-        With readSQL
-            While .Read()
-                ' Set up for row positioning and look up and set row number
-                For i = 1 To UBound(astrArray, 1)
-                    ' Column 0 of the result holds State or Category and is compared with the
-                    ' labels in column 0 of the grid.
-                    If readSQL.GetString(0) = astrArray(i, 0) Then Exit For
-                Next i
-                ' Set up for column positioning and look up and set column number
-                For j = 1 To UBound(astrArray, 2)
-                    If readSQL.GetString(1) = astrArray(0, j) Then Exit For
-                Next j
-                ' Update cells if data is in usable time interval
-                If i < UBound(astrArray, 1) And j < UBound(astrArray, 2) Then
-                    astrArray(i, j) = CStr(Convert.ToInt32(readSQL.GetDecimal(3)))
-                Else
-                    strDR = readSQL.GetString(0) & ", " _
-                          & readSQL.GetString(1) & ", " _
-                          & CStr(readSQL.GetDecimal(3))
-                End If
-            End While
+            ' populate the array object with values returned by the query
+            With readSQL
+                While .Read()
+                    ' Set up for row positioning and look up and set row number
+                    For i = 1 To UBound(astrArray, 1)
+                        ' Column 0 of the result holds State or Category and is compared with the
+                        ' labels in column 0 of the grid.
+                        If readSQL.GetString(0) = astrArray(i, 0) Then Exit For
+                    Next i
+                    ' Set up for column positioning and look up and set column number
+                    For j = 1 To UBound(astrArray, 2)
+                        If readSQL.GetString(1) = astrArray(0, j) Then Exit For
+                    Next j
+                    ' Update cells if data is in usable time interval
+                    If i < UBound(astrArray, 1) And j < UBound(astrArray, 2) Then
+                        astrArray(i, j) = CStr(Convert.ToInt32(readSQL.GetDecimal(3)))
+                    Else
+                        strDR = readSQL.GetString(0) & ", " _
+                              & readSQL.GetString(1) & ", " _
+                              & CStr(readSQL.GetDecimal(3))
+                    End If
+                End While
 
-            ' Clean up the SQL objects
-            .Close()
-        End With
-        conSQL.Close()
+                ' Clean up the SQL objects
+                .Close()
+            End With
+        Finally
+            conSQL.Close()
+        End Try
 
         ' Compute row and column totals
         For i = 1 To UBound(astrArray, 1) - 1
@@ -441,7 +445,8 @@ Public Class frmHarness
             ' With column totals off, the last row is left out.
             If i = UBound(astrArray, 1) And Not blnColTotals Then Exit For
             If i = 0 Then
-                strReportDoc = strReportDoc & "   <title>" & strTitle & "</title>" & strCrLf _
+                strReportDoc = strReportDoc & "   <title>" _
+                             & Security.SecurityElement.Escape(strTitle) & "</title>" & strCrLf _
                              & "   <header>" & strCrLf _
                              & Space(6) & "<row>" & strCrLf
                 For j = 0 To UBound(astrArray, 2)
@@ -616,8 +621,9 @@ Public Class frmHarness
     ' Modify the title in the XML Request Document
     Private Sub txtTitle_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtTitle.TextChanged
         ' strTitle must still hold the old title for the match, so it is updated only afterwards.
-        strXML = Replace(strXML, "<title>" & strTitle & "</title>", "<title>" _
-                      & txtTitle.Text & "</title>")
+        strXML = Replace(strXML, "<title>" & Security.SecurityElement.Escape(strTitle) _
+                      & "</title>", "<title>" & Security.SecurityElement.Escape(txtTitle.Text) _
+                      & "</title>")
         strTitle = txtTitle.Text
         txtDoc.Text = strXML
         cmdExecute.Enabled = False
@@ -628,10 +634,12 @@ Public Class frmHarness
         Try
             ' Be sure date is valid before attempting to format it
             If InStr(txtStartDate.Text, "//") = 0 Then
-                datStartDate = CDate(txtStartDate.Text)
-                If datStartDate.Month > 0 And datStartDate.Day > 0 Then
-                    ' Only dates from 1/1/2000 to 1/1/2005 inclusive reach the document.
-                    If datStartDate >= #1/1/2000# And datStartDate <= #1/1/2005# Then
+                Dim datTyped As Date = CDate(txtStartDate.Text)
+                If datTyped.Month > 0 And datTyped.Day > 0 Then
+                    ' Only dates from 1/1/2000 to 1/1/2005 inclusive reach the document and the
+                    ' query.
+                    If datTyped >= #1/1/2000# And datTyped <= #1/1/2005# Then
+                        datStartDate = datTyped
                         strXML = Replace(strXML, "<startdate>" _
                                  & strStartDate & "</startdate>", "<startdate>" _
                                  & Format(datStartDate, "M/d/yyyy") & "</startdate>")

@@ -47,7 +47,7 @@ Public Class HarnessTests
     End Sub
 
     <Fact>
-    Public Sub OnlyValidDatesInRangeReachTheDocument()
+    Public Sub OnlyValidDatesInRangeReachTheDocumentAndTheQuery()
         Using frm As frmHarness = NewHarness()
             frm.txtStartDate.Text = "1/1/1999"
             Assert.Contains("<startdate>1/1/2001</startdate>", frm.txtDoc.Text)
@@ -55,6 +55,9 @@ Public Class HarnessTests
             Assert.Contains("<startdate>1/1/2001</startdate>", frm.txtDoc.Text)
             frm.txtStartDate.Text = "6/1/2002"
             Assert.Contains("<startdate>6/1/2002</startdate>", frm.txtDoc.Text)
+            frm.txtStartDate.Text = "1/1/2006"
+            frm.cmdQuery.PerformClick()
+            Assert.Contains("BETWEEN '6/1/2002 00:00:00 AM' AND '5/31/2003 11:59:59 PM'", frm.txtDoc.Text)
         End Using
     End Sub
 
@@ -169,12 +172,10 @@ Public Class HarnessTests
     End Sub
 
     <Fact>
-    Public Sub TimeSeriesReportWithAMissingElementUsesTheFieldsReadUpToIt()
+    Public Sub TimeSeriesReportWithAMissingElementRaisesTheParseError()
         Using frm As frmHarness = NewHarness()
             Dim request As String = RequestDoc(frm, "Short Request", "6/1/2001").Replace("<interval>Month</interval>", "")
-            Dim report As String = frm.TimeSeriesReport(request)
-            Assert.Contains("<title>Short Request</title>", report)
-            Assert.Contains("<col id='hdr_col_2001Q2' cell='R1C2'>2001Q2</col>", report)
+            Assert.Throws(Of Xml.XmlException)(Function() frm.TimeSeriesReport(request))
         End Using
     End Sub
 
