@@ -148,8 +148,6 @@ Public Class frmHarness
                 End If
             End With
 
-        Catch
-            Throw
         Finally
             ' Clean up reader and XML connection objects
             strReader.Close()
