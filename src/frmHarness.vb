@@ -97,7 +97,6 @@ Public Class frmHarness
         Dim xmlReader As XmlTextReader = Nothing
         Dim strReport As String
         Dim strSQL As String
-        Dim strNull As String
 
         'use the reader to obtain report parameters from the request doc
         Try
@@ -118,7 +117,7 @@ Public Class frmHarness
 
                 ' datatable, count and avgvalue are read only to move past them; their values are
                 ' not used.
-                strNull = .ReadElementString("datatable")
+                .ReadElementString("datatable")
                 If .ReadElementString("rowsby") = "State" Then
                     blnStates = True
                 Else
@@ -129,8 +128,8 @@ Public Class frmHarness
                 strStartTime = .ReadElementString("starttime")
                 strInterval = .ReadElementString("interval")
                 strDataCols = .ReadElementString("datacolumns")
-                strNull = .ReadElementString("count")
-                strNull = .ReadElementString("avgvalue")
+                .ReadElementString("count")
+                .ReadElementString("avgvalue")
                 If .ReadElementString("rowtotals") = "Yes" Then
                     blnRowTotals = True
                 Else
@@ -580,7 +579,7 @@ Public Class frmHarness
     Private Sub cmdExecute_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdExecute.Click
         ' GenerateReport fills the text box and the timing itself; the returned document is not
         ' needed here.
-        Dim strRpt As String = GenerateReport(strQuery)
+        GenerateReport(strQuery)
     End Sub
 
     ' Writes the cleartext XML document to a file
